@@ -1,0 +1,263 @@
+Partial Public Class PageScraperForm
+    Inherits System.Windows.Forms.Form
+
+
+    ''' <summary>
+    ''' Crawls result pages of the chosen category in steps of ten: it loads a first page to read
+    ''' the total count, then, for each offset from the offset box up to that plus the count box,
+    ''' loads the page and runs ProcessUrl once per comma-separated address in UrlTextBox.
+    ''' </summary>
+    Private Sub RunCrawl(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles StopButton.Click
+        Dim startOffset, lastPage As Integer
+        Dim entryLength, maxPage, entryIndex As Integer
+        Try
+            CrawlTimer.Start()
+            TaskProgressBar.Value = 10
+            Dim endOffset As Integer
+            Dim entry, category, baseUrl As String
+            Dim waitCount As Integer
+
+            category = ResultTextBox.Text
+            ' EncodeCategory's output becomes part of the base URL below.
+            category = EncodeCategory(category)
+
+
+            MainBrowser.Navigate("https://www.bookr.com/de/a-suche?L_0=&pc=&ort=&from-months=0&ptype=alle&rubric=&sort=escdate")
+            waitCount = 0
+            ' Keeps looping until the browser reports Complete and the counter has reached 50000,
+            ' so every page load yields at least 50000 DoEvents calls.
+            While ((MainBrowser.ReadyState <> WebBrowserReadyState.Complete Or waitCount < 50000))
+                Application.DoEvents()
+                waitCount = waitCount + 1
+            End While
+            ' The "Autoren" check uses the raw box text, while the other branch builds the URL
+            ' from the encoded category with slashes escaped as %2F.
+            If ResultTextBox.Text = "Autoren" Then
+                baseUrl = "https://www.bookr.com/autoreninfo/verzeichnis/"
+                MainBrowser.Navigate(baseUrl & "%.html")
+            Else
+                category = category.Replace("/", "%2F")
+                baseUrl = "http://www.bookr.com/" & category & "/ist-von-der-rubrik?c=de"
+                MainBrowser.Navigate(baseUrl & "&L_0=&pc=&ort=&from-months=0&ptype=alle&rubric=&sort=escdate&zstart=")
+            End If
+
+            waitCount = 0
+            While ((MainBrowser.ReadyState <> WebBrowserReadyState.Complete Or waitCount < 50000))
+                Application.DoEvents()
+                waitCount = waitCount + 1
+            End While
+
+            Dim offset As Integer
+            offset = 0
+            ' The text total read from the page sets the last page; a result of zero is raised to
+            ' one so at least one page is visited.
+            lastPage = ExtractPageText()
+            If lastPage = 0 Then
+                lastPage = 1
+            End If
+            If IsNumeric(OffsetTextBox.Text) = True Then
+                offset = OffsetTextBox.Text
+            Else
+
+                OffsetTextBox.Text = 0
+            End If
+            ' One page beyond the read total is allowed as the page limit.
+            maxPage = lastPage + 1
+            ' An empty or non-numeric page count defaults to maxPage; after that the count is
+            ' always numeric, so the later fallback of 10 is not reached.
+            If IsNumeric(InputTextBox.Text) = False Then
+                InputTextBox.Text = maxPage
+            End If
+            If IsNumeric(InputTextBox.Text) = False Then
+                InputTextBox.Text = 10
+            End If
+            Dim pageCount As Integer
+            startOffset = OffsetTextBox.Text
+            pageCount = InputTextBox.Text
+            endOffset = startOffset + pageCount
+            ' Offset advances by ten per pass. Example: offset box 0 and count box 30 gives passes
+            ' at offsets 0, 10, 20 and 30, stopping earlier if offset / 10 exceeds maxPage.
+            While ((offset / 10) <= maxPage And offset <= endOffset)
+                Dim pageUrl As String
+                ' The page number is offset / 10 rounded, plus one: offset 20 appends "3" to
+                ' baseUrl.
+                pageUrl = baseUrl & (Math.Round(offset / 10, 0) + 1)
+                ' Below offset 10 the page already loaded above is used without navigating again.
+                If offset >= 10 Then
+                    Me.MainBrowser.Navigate(pageUrl)
+                    waitCount = 0
+                    ' Waits at least 200000 iterations and leaves once the counter passes 600000,
+                    ' even if the page is still loading.
+                    While ((MainBrowser.ReadyState <> WebBrowserReadyState.Complete Or waitCount < 200000))
+                        Application.DoEvents()
+                        waitCount = waitCount + 1
+                        If waitCount > 600000 Then Exit While
+                    End While
+                End If
+
+                Dim urlList, savedUrl As String
+                Dim entries() As String
+                ' UrlTextBox holds a comma-separated list; its text is saved so it can be restored
+                ' after each entry has been written into it.
+                urlList = UrlTextBox.Text
+                savedUrl = UrlTextBox.Text
+                entries = urlList.Split(","c)
+                For entryIndex = 0 To entries.Length - 1
+                    entry = entries(entryIndex)
+                    entryLength = 0
+                    entryLength = entry.Length
+                    If entryLength > 1 Then
+                        ' Only one leading and one trailing space are removed; entries shorter
+                        ' than two characters after this are skipped.
+                        If entry.Substring(0, 1) = " " Then entry = entry.Substring(1, entry.Length - 1)
+                        If entry.Substring(entry.Length - 1, 1) = " " Then entry = entry.Substring(0, entry.Length - 1)
+                    End If
+                    If entry.Length >= 2 Then
+                        ' ProcessUrl takes its address from UrlTextBox, so each entry is placed
+                        ' there before the call.
+                        UrlTextBox.Text = entry
+                        ProcessUrl()
+                        waitCount = 0
+                        While waitCount < 100000
+                            Application.DoEvents()
+                            waitCount = waitCount + 1
+                        End While
+                    End If
+                Next
+                waitCount = 0
+                While waitCount < 80000
+                    Application.DoEvents()
+                    waitCount = waitCount + 1
+                End While
+                UrlTextBox.Text = savedUrl
+                offset = offset + 10
+            End While
+            TaskProgressBar.Value = 100
+            CrawlTimer.Stop()
+
+            HideStatusPanels()
+        Catch ex As Exception
+
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' Scans paragraphs shorter than 150 characters that contain "Wortanzahl", strips their tags,
+    ''' takes up to 100 characters starting five after "Insgesamt", cuts before "Texte", and removes
+    ''' dots and spaces. The last matching paragraph wins, and an empty string is returned when none
+    ''' match. With no As clause, the result is returned as Object.
+    ''' </summary>
+    Public Function ExtractPageText()
+        Try
+            Dim ace As System.Windows.Forms.HtmlElement
+            Dim ALL As System.Windows.Forms.HtmlElementCollection
+
+            Dim conti, part As String
+            Dim pos, pos2 As Integer
+            conti = ""
+            ALL = MainBrowser.Document.GetElementsByTagName("p")
+            For Each ace In ALL
+                If ace.OuterHtml.Contains("Wortanzahl") And ace.OuterHtml.Length < 150 Then
+
+                    conti = ace.OuterHtml
+                    conti = System.Text.RegularExpressions.Regex.Replace(conti, "<.*?>", String.Empty, System.Text.RegularExpressions.RegexOptions.Singleline)
+
+                    part = "Insgesamt"
+                    pos = InStr(1, conti, part)
+                    part = Mid(conti, pos + 5, 100)
+                    pos2 = InStr(1, part, "Texte")
+                    part = Mid(part, 1, pos2 - 1)
+
+                    conti = part.Replace(".", "")
+                    conti = conti.Replace(" ", "")
+                End If
+            Next
+            ExtractPageText = conti
+        Catch ex As Exception
+
+        End Try
+    End Function
+
+    ''' <summary>
+    ''' Scrapes the chosen category into a CSV list through ScrapeDocument, then counts that file's
+    ''' lines and shows the count in StatusMessageLabel.
+    ''' </summary>
+    Private Sub SaveResults(ByVal sender As System.Object, ByVal e As System.EventArgs)
+        Try
+            TaskProgressBar.Value = 10
+            If EnableCheckBox.Checked = True Then
+                ' When the checkbox is set, the old comparison list is deleted first; a failed
+                ' delete, such as a missing file, is ignored.
+                Dim oldList As String = _outputFolder & "Titel vergleichsliste.csv"
+                Try
+                    Kill(oldList)
+                Catch ex As Exception
+
+                End Try
+            End If
+            Dim waitCount As Integer
+            Dim category, line As String
+            Dim lineCount As Integer
+
+
+
+            category = ResultTextBox.Text
+            category = EncodeCategory(category)
+            If ResultTextBox.Text = "Autoren" Then
+                MainBrowser.Navigate("www.literaturport.de/Autoren.html")
+            Else
+                MainBrowser.Navigate("http://www.bookr.com/" & category & "/ist-von-der-rubrik/?L_0&pc&L_0&L_5&L_1%5Bbiografie%5D&L_1%5Btexte%5D&L_1%5Bzitate%5D&from-months&from-years&L_6&L_11%5Bdramaturgie%5D&L_11%5Btexte%5D&L_11%5Bzitate%5D&sort&L_12%5Bdramaturgie%5D&L_12%5Btexte%5D&L_12%5Bzitate%5D")
+            End If
+
+            waitCount = 0
+            ' Same wait pattern as the crawl, with a minimum of 10000 iterations.
+            While ((MainBrowser.ReadyState <> WebBrowserReadyState.Complete Or waitCount < 10000))
+                Application.DoEvents()
+                waitCount = waitCount + 1
+            End While
+            ' Only the exact text "7" makes the page total be read from the loaded document, with
+            ' 10 added, into the count box.
+            If InputTextBox.Text = "7" Then
+
+                Dim pageTotal As Integer
+                pageTotal = getpages(MainBrowser.DocumentText, "&zs")
+                InputTextBox.Text = pageTotal + 10
+            End If
+            ' This category value gets a fixed file name; every other category uses its encoded
+            ' form in the name.
+            If ResultTextBox.Text = "1%2Burbe%2Bit" Then
+                ScrapeDocument("Titel 1%2Burbe%2Bit.csv", "http://www.bookr.com/" & category & "/ist-von-der-rubrik/?L_1%5Btexte%5D=1&L_0&pc&L_0&L_5&L_1%5Bbiografie%5D&L_1%5Bzitate%5D&from-months&from-years&L_6&L_11%5Bdramaturgie%5D&L_11%5Btexte%5D&L_11%5Bzitate%5D&sort&L_12%5Bdramaturgie%5D&L_12%5Btexte%5D&L_12%5Bzitate%5D", CInt(InputTextBox.Text / 10), "5")
+            Else
+                ScrapeDocument("Titel " & category & ".csv", "http://www.bookr.com/" & category & "/ist-von-der-rubrik/?L_1%5Btexte%5D=1&L_0&pc&L_0&L_5&L_1%5Bbiografie%5D&L_1%5Bzitate%5D&from-months&from-years&L_6&L_11%5Bdramaturgie%5D&L_11%5Btexte%5D&L_11%5Bzitate%5D&sort&L_12%5Bdramaturgie%5D&L_12%5Btexte%5D&L_12%5Bzitate%5D", CInt(InputTextBox.Text / 10), "5")
+            End If
+            lineCount = 0
+
+
+            Try
+                Dim fileNumber As String = FreeFile()
+
+                ' The file opened here is named from the raw box text, whereas the file written by
+                ' ScrapeDocument uses the encoded category, so the two names match only when
+                ' encoding leaves the text unchanged.
+                FileOpen(fileNumber, _outputFolder & "Titel " & ResultTextBox.Text & ".csv", OpenMode.Input)
+                ' Reads line by line until end of file; lineCount counts every line read,
+                ' including a blank last line.
+                Do
+                    line = LineInput(fileNumber)
+                    lineCount = lineCount + 1
+                Loop While (Not (EOF(fileNumber)))
+
+                FileClose(fileNumber)
+                StatusMessageLabel.Text = lineCount
+            Catch ex As Exception
+
+            End Try
+            ' The "Fertig" message is shown even when the line count failed, because that failure
+            ' is swallowed by the inner Catch.
+            MessageBox.Show("Fertig")
+            TaskProgressBar.Value = 100
+        Catch ex As Exception
+
+        End Try
+    End Sub
+End Class
