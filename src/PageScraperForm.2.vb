@@ -182,7 +182,8 @@ Partial Public Class PageScraperForm
     ''' Scrapes the chosen category into a CSV list through ScrapeDocument, then counts that file's
     ''' lines and shows the count in StatusMessageLabel.
     ''' </summary>
-    Private Sub SaveResults(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub SaveResults(ByVal sender As System.Object, ByVal e As System.EventArgs) _
+        Handles StartButton.Click
         Try
             TaskProgressBar.Value = 10
             If EnableCheckBox.Checked = True Then
@@ -259,5 +260,66 @@ Partial Public Class PageScraperForm
         Catch ex As Exception
 
         End Try
+    End Sub
+
+    ''' <summary>
+    ''' Percent-encodes the category for the address; "/" is left as it is.
+    ''' </summary>
+    Private Function EncodeCategory(ByVal category As String) As String
+        EncodeCategory = Uri.EscapeUriString(category)
+    End Function
+
+    ''' <summary>
+    ''' Opens the address in UrlTextBox in MainBrowser; the caller waits for the page.
+    ''' </summary>
+    Private Sub ProcessUrl()
+        MainBrowser.Navigate(UrlTextBox.Text)
+    End Sub
+
+    Private Sub HideStatusPanels()
+        LoadingPictureBox.Visible = False
+        ErrorPictureBox.Visible = False
+    End Sub
+
+    ''' <summary>
+    ''' Returns the largest number after "=" that follows an occurrence of marker, such as 20 for
+    ''' "&amp;zstart=20" with the marker "&amp;zs"; 0 when the marker is not found.
+    ''' </summary>
+    Public Function getpages(ByVal html As String, ByVal marker As String) As Integer
+        Dim found As System.Text.RegularExpressions.Match
+        getpages = 0
+        For Each found In System.Text.RegularExpressions.Regex.Matches(html, System.Text.RegularExpressions.Regex.Escape(marker) & "[^=]*=(\d+)")
+            If CInt(found.Groups(1).Value) > getpages Then getpages = CInt(found.Groups(1).Value)
+        Next
+    End Function
+
+    ''' <summary>
+    ''' Writes fileName anew with one line per table row of the pages url &amp; "&amp;zstart=" 0, 10, ...
+    ''' (pageCount pages): the text of the row's first columnCount cells, joined with ";".
+    ''' </summary>
+    Private Sub ScrapeDocument(ByVal fileName As String, ByVal url As String, ByVal pageCount As Integer, ByVal columnCount As Integer)
+        Dim fileNumber As Integer = FreeFile()
+        Dim page, waitCount, cellIndex As Integer
+        Dim line As String
+        FileOpen(fileNumber, _outputFolder & fileName, OpenMode.Output)
+        For page = 0 To pageCount - 1
+            MainBrowser.Navigate(url & "&zstart=" & page * 10)
+            waitCount = 0
+            While ((MainBrowser.ReadyState <> WebBrowserReadyState.Complete Or waitCount < 10000))
+                Application.DoEvents()
+                waitCount = waitCount + 1
+            End While
+            For Each row As HtmlElement In MainBrowser.Document.GetElementsByTagName("tr")
+                line = ""
+                cellIndex = 0
+                For Each cell As HtmlElement In row.GetElementsByTagName("td")
+                    If cellIndex > 0 And cellIndex < columnCount Then line = line & ";"
+                    If cellIndex < columnCount Then line = line & System.Text.RegularExpressions.Regex.Replace(cell.OuterHtml, "<.*?>", String.Empty, System.Text.RegularExpressions.RegexOptions.Singleline)
+                    cellIndex = cellIndex + 1
+                Next
+                PrintLine(fileNumber, line)
+            Next
+        Next
+        FileClose(fileNumber)
     End Sub
 End Class

@@ -65,19 +65,23 @@ Partial Public Class PageScraperForm
     ''' Paired with ResetCursorOnLeave: enter shows the hand cursor, leave restores the default; the
     ''' hover pair below does the same.
     ''' </summary>
-    Private Sub SetHandCursorOnEnter(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub SetHandCursorOnEnter(ByVal sender As Object, ByVal e As System.EventArgs) _
+        Handles HomeLink.MouseEnter
         Cursor.Current = Cursors.Hand
     End Sub
 
-    Private Sub ResetCursorOnLeave(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub ResetCursorOnLeave(ByVal sender As Object, ByVal e As System.EventArgs) _
+        Handles HomeLink.MouseLeave
         Cursor.Current = Cursors.Default
     End Sub
 
-    Private Sub SetHandCursorOnHover(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub SetHandCursorOnHover(ByVal sender As Object, ByVal e As System.EventArgs) _
+        Handles HomeLink.MouseHover
         Cursor.Current = Cursors.Hand
     End Sub
 
-    Private Sub ResetCursorOnHover(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub ResetCursorOnHover(ByVal sender As Object, ByVal e As System.EventArgs) _
+        Handles HomeLink.MouseLeave
         Cursor.Current = Cursors.Default
     End Sub
 
@@ -271,7 +275,8 @@ Partial Public Class PageScraperForm
     ''' <summary>
     ''' Opens the fixed start address in MainBrowser; sender and e are ignored.
     ''' </summary>
-    Private Sub NavigateToHome(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub NavigateToHome(ByVal sender As System.Object, ByVal e As System.EventArgs) _
+        Handles HomeLink.LinkClicked
         MainBrowser.Navigate("http://www.twitter.com/sampleprofile")
     End Sub
 

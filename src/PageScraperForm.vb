@@ -91,6 +91,10 @@ Partial Public Class PageScraperForm
     Friend WithEvents _closeButton As System.Windows.Forms.Button
     Friend WithEvents _fadeInTimer As System.Windows.Forms.Timer
     Friend WithEvents _fadeOutTimer As System.Windows.Forms.Timer
+    Friend WithEvents CrawlTimer As System.Windows.Forms.Timer
+    Friend WithEvents OffsetTextBox As System.Windows.Forms.TextBox
+    Friend WithEvents textBox15 As System.Windows.Forms.TextBox
+    Friend WithEvents ScriptBrowser As System.Windows.Forms.WebBrowser
 
     ''' <summary>
     ''' A Short that starts at 0, shared by whatever code in the class reads or changes it.
@@ -108,6 +112,192 @@ Partial Public Class PageScraperForm
     ''' </summary>
     Dim _counter As Short
     Private _cursorPictureBox As PictureBox
+
+    'Hinweis: Die folgende Prozedur ist für den Windows Form-Designer erforderlich.
+    <System.Diagnostics.DebuggerStepThrough()> _
+    Private Sub InitializeComponent()
+        Me._components = New System.ComponentModel.Container()
+        Me.MainBrowser = New System.Windows.Forms.WebBrowser()
+        Me.ScriptBrowser = New System.Windows.Forms.WebBrowser()
+        Me._label13 = New System.Windows.Forms.Label()
+        Me.ResultTextBox = New System.Windows.Forms.TextBox()
+        Me._label14 = New System.Windows.Forms.Label()
+        Me.UrlTextBox = New System.Windows.Forms.TextBox()
+        Me._label15 = New System.Windows.Forms.Label()
+        Me.InputTextBox = New System.Windows.Forms.TextBox()
+        Me._label16 = New System.Windows.Forms.Label()
+        Me.OffsetTextBox = New System.Windows.Forms.TextBox()
+        Me._label17 = New System.Windows.Forms.Label()
+        Me.textBox15 = New System.Windows.Forms.TextBox()
+        Me.EnableCheckBox = New System.Windows.Forms.CheckBox()
+        Me.StopButton = New System.Windows.Forms.Button()
+        Me.StartButton = New System.Windows.Forms.Button()
+        Me.TaskProgressBar = New System.Windows.Forms.ProgressBar()
+        Me.StatusMessageLabel = New System.Windows.Forms.Label()
+        Me.HomeLink = New System.Windows.Forms.LinkLabel()
+        Me.LoadingPictureBox = New System.Windows.Forms.PictureBox()
+        Me.ErrorPictureBox = New System.Windows.Forms.PictureBox()
+        Me.CrawlTimer = New System.Windows.Forms.Timer(Me._components)
+        Me.SuspendLayout()
+        '
+        'MainBrowser
+        '
+        Me.MainBrowser.Location = New System.Drawing.Point(12, 160)
+        Me.MainBrowser.Name = "MainBrowser"
+        Me.MainBrowser.Size = New System.Drawing.Size(560, 400)
+        '
+        'ScriptBrowser
+        '
+        Me.ScriptBrowser.Location = New System.Drawing.Point(584, 160)
+        Me.ScriptBrowser.Name = "ScriptBrowser"
+        Me.ScriptBrowser.Size = New System.Drawing.Size(200, 400)
+        '
+        '_label13
+        '
+        Me._label13.Location = New System.Drawing.Point(12, 15)
+        Me._label13.Name = "_label13"
+        Me._label13.Size = New System.Drawing.Size(90, 20)
+        Me._label13.Text = "Kategorie"
+        '
+        'ResultTextBox
+        '
+        Me.ResultTextBox.Location = New System.Drawing.Point(110, 12)
+        Me.ResultTextBox.Name = "ResultTextBox"
+        Me.ResultTextBox.Size = New System.Drawing.Size(200, 20)
+        '
+        '_label14
+        '
+        Me._label14.Location = New System.Drawing.Point(12, 41)
+        Me._label14.Name = "_label14"
+        Me._label14.Size = New System.Drawing.Size(90, 20)
+        Me._label14.Text = "Adressen"
+        '
+        'UrlTextBox
+        '
+        Me.UrlTextBox.Location = New System.Drawing.Point(110, 38)
+        Me.UrlTextBox.Name = "UrlTextBox"
+        Me.UrlTextBox.Size = New System.Drawing.Size(462, 20)
+        '
+        '_label15
+        '
+        Me._label15.Location = New System.Drawing.Point(12, 67)
+        Me._label15.Name = "_label15"
+        Me._label15.Size = New System.Drawing.Size(90, 20)
+        Me._label15.Text = "Anzahl"
+        '
+        'InputTextBox
+        '
+        Me.InputTextBox.Location = New System.Drawing.Point(110, 64)
+        Me.InputTextBox.Name = "InputTextBox"
+        Me.InputTextBox.Size = New System.Drawing.Size(60, 20)
+        '
+        '_label16
+        '
+        Me._label16.Location = New System.Drawing.Point(190, 67)
+        Me._label16.Name = "_label16"
+        Me._label16.Size = New System.Drawing.Size(60, 20)
+        Me._label16.Text = "Offset"
+        '
+        'OffsetTextBox
+        '
+        Me.OffsetTextBox.Location = New System.Drawing.Point(250, 64)
+        Me.OffsetTextBox.Name = "OffsetTextBox"
+        Me.OffsetTextBox.Size = New System.Drawing.Size(60, 20)
+        '
+        '_label17
+        '
+        Me._label17.Location = New System.Drawing.Point(330, 67)
+        Me._label17.Name = "_label17"
+        Me._label17.Size = New System.Drawing.Size(60, 20)
+        Me._label17.Text = "Anker-ID"
+        '
+        'textBox15
+        '
+        Me.textBox15.Location = New System.Drawing.Point(390, 64)
+        Me.textBox15.Name = "textBox15"
+        Me.textBox15.Size = New System.Drawing.Size(182, 20)
+        '
+        'EnableCheckBox
+        '
+        Me.EnableCheckBox.Location = New System.Drawing.Point(330, 12)
+        Me.EnableCheckBox.Name = "EnableCheckBox"
+        Me.EnableCheckBox.Size = New System.Drawing.Size(242, 20)
+        Me.EnableCheckBox.Text = "Vergleichsliste löschen"
+        '
+        'StopButton
+        '
+        Me.StopButton.Location = New System.Drawing.Point(12, 94)
+        Me.StopButton.Name = "StopButton"
+        Me.StopButton.Size = New System.Drawing.Size(140, 25)
+        Me.StopButton.Text = "Seiten abrufen"
+        '
+        'StartButton
+        '
+        Me.StartButton.Location = New System.Drawing.Point(160, 94)
+        Me.StartButton.Name = "StartButton"
+        Me.StartButton.Size = New System.Drawing.Size(140, 25)
+        Me.StartButton.Text = "Titel speichern"
+        '
+        'TaskProgressBar
+        '
+        Me.TaskProgressBar.Location = New System.Drawing.Point(12, 128)
+        Me.TaskProgressBar.Name = "TaskProgressBar"
+        Me.TaskProgressBar.Size = New System.Drawing.Size(460, 20)
+        '
+        'StatusMessageLabel
+        '
+        Me.StatusMessageLabel.Location = New System.Drawing.Point(480, 131)
+        Me.StatusMessageLabel.Name = "StatusMessageLabel"
+        Me.StatusMessageLabel.Size = New System.Drawing.Size(92, 20)
+        '
+        'HomeLink
+        '
+        Me.HomeLink.Location = New System.Drawing.Point(320, 99)
+        Me.HomeLink.Name = "HomeLink"
+        Me.HomeLink.Size = New System.Drawing.Size(100, 20)
+        Me.HomeLink.Text = "Startseite"
+        '
+        'LoadingPictureBox
+        '
+        Me.LoadingPictureBox.Location = New System.Drawing.Point(584, 12)
+        Me.LoadingPictureBox.Name = "LoadingPictureBox"
+        Me.LoadingPictureBox.Size = New System.Drawing.Size(64, 64)
+        '
+        'ErrorPictureBox
+        '
+        Me.ErrorPictureBox.Location = New System.Drawing.Point(656, 12)
+        Me.ErrorPictureBox.Name = "ErrorPictureBox"
+        Me.ErrorPictureBox.Size = New System.Drawing.Size(64, 64)
+        '
+        'PageScraperForm
+        '
+        Me.ClientSize = New System.Drawing.Size(796, 572)
+        Me.Controls.Add(Me.MainBrowser)
+        Me.Controls.Add(Me.ScriptBrowser)
+        Me.Controls.Add(Me._label13)
+        Me.Controls.Add(Me.ResultTextBox)
+        Me.Controls.Add(Me._label14)
+        Me.Controls.Add(Me.UrlTextBox)
+        Me.Controls.Add(Me._label15)
+        Me.Controls.Add(Me.InputTextBox)
+        Me.Controls.Add(Me._label16)
+        Me.Controls.Add(Me.OffsetTextBox)
+        Me.Controls.Add(Me._label17)
+        Me.Controls.Add(Me.textBox15)
+        Me.Controls.Add(Me.EnableCheckBox)
+        Me.Controls.Add(Me.StopButton)
+        Me.Controls.Add(Me.StartButton)
+        Me.Controls.Add(Me.TaskProgressBar)
+        Me.Controls.Add(Me.StatusMessageLabel)
+        Me.Controls.Add(Me.HomeLink)
+        Me.Controls.Add(Me.LoadingPictureBox)
+        Me.Controls.Add(Me.ErrorPictureBox)
+        Me.Name = "PageScraperForm"
+        Me.Text = "PageScraperForm"
+        Me.ResumeLayout(False)
+        Me.PerformLayout()
+
+    End Sub
 
     ''' <summary>
     ''' Controls must not be touched before InitializeComponent returns. Until then every WithEvents
