@@ -143,7 +143,7 @@ Partial Public Class PageScraperForm
 
     ''' <summary>
     ''' Scans paragraphs shorter than 150 characters that contain "Wortanzahl", strips their tags,
-    ''' takes up to 100 characters starting five after "Insgesamt", cuts before "Texte", and removes
+    ''' takes up to 100 characters starting after "Insgesamt", cuts before "Texte", and removes
     ''' dots and spaces. The last matching paragraph wins, and an empty string is returned when none
     ''' match. With no As clause, the result is returned as Object.
     ''' </summary>
@@ -164,7 +164,7 @@ Partial Public Class PageScraperForm
 
                     part = "Insgesamt"
                     pos = InStr(1, conti, part)
-                    part = Mid(conti, pos + 5, 100)
+                    part = Mid(conti, pos + Len(part), 100)
                     pos2 = InStr(1, part, "Texte")
                     part = Mid(part, 1, pos2 - 1)
 

@@ -22,3 +22,33 @@ Public Class PageScraperFormTests
         End Using
     End Sub
 End Class
+
+Public Class PageHelperTests
+
+    Private Shared Function Load(ByVal address As String) As PageScraperForm
+        Dim form As New PageScraperForm()
+        form.MainBrowser.Navigate(address)
+        Assert.Equal(WebBrowserReadyState.Complete, form.MainBrowser.ReadyState)
+        Return form
+    End Function
+
+    <Fact>
+    Public Sub ExtractPageTextReadsTheListingTotal()
+        Using form As PageScraperForm = Load("http://www.bookr.com/lyrik/ist-von-der-rubrik?c=de")
+            Assert.Equal("23", form.ExtractPageText())
+        End Using
+        Using form As PageScraperForm = Load("http://www.bookr.com/autoreninfo/profil")
+            Assert.Equal("", form.ExtractPageText())
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub ExtractPageValueReadsTheFirstAnchorsId()
+        Using form As PageScraperForm = Load("https://www.bookr.com/prosa/ist-von-der-rubrik/")
+            Assert.Equal("1001", form.ExtractPageValue())
+        End Using
+        Using form As PageScraperForm = Load("http://www.bookr.com/")
+            Assert.Equal("", form.ExtractPageValue())
+        End Using
+    End Sub
+End Class
