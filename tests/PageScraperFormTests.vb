@@ -52,3 +52,62 @@ Public Class PageHelperTests
         End Using
     End Sub
 End Class
+
+Public Class JobTests
+
+    Private Shared Function SiteLog() As String()
+        Return IO.File.ReadAllLines(Environment.GetEnvironmentVariable("SITE_LOG"))
+    End Function
+
+    <Fact>
+    Public Sub CrawlVisitsTheListingPagesAndEachAddressOnEveryPass()
+        Using form As New PageScraperForm()
+            form.Show()
+            form.ResultTextBox.Text = "lyrik"
+            form.InputTextBox.Text = "20"
+            form.OffsetTextBox.Text = "0"
+            form.UrlTextBox.Text = "http://www.bookr.com/text/1001, http://www.bookr.com/text/1002"
+            Dim before As Integer = SiteLog().Length
+            form.StopButton.PerformClick()
+            Assert.Equal({"http://www.bookr.com/de/a-suche?L_0=&pc=&ort=&from-months=0&ptype=alle&rubric=&sort=escdate",
+                          "http://www.bookr.com/lyrik/ist-von-der-rubrik?c=de&L_0=&pc=&ort=&from-months=0&ptype=alle&rubric=&sort=escdate&zstart=",
+                          "http://www.bookr.com/text/1001", "http://www.bookr.com/text/1002",
+                          "http://www.bookr.com/lyrik/ist-von-der-rubrik?c=de2", "http://www.bookr.com/text/1001", "http://www.bookr.com/text/1002",
+                          "http://www.bookr.com/lyrik/ist-von-der-rubrik?c=de3", "http://www.bookr.com/text/1001", "http://www.bookr.com/text/1002"},
+                         SiteLog().Skip(before))
+            Assert.Equal(100, form.TaskProgressBar.Value)
+            Assert.Equal("http://www.bookr.com/text/1001, http://www.bookr.com/text/1002", form.UrlTextBox.Text)
+            Assert.False(form.LoadingPictureBox.Visible Or form.ErrorPictureBox.Visible)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub SaveTitlesWritesOneLinePerRowOfThePagesTheListingNames()
+        Using form As New PageScraperForm(), closer As New Timer With {.Interval = 200}
+            Dim shown As String = Nothing
+            AddHandler closer.Tick, Sub()
+                                        For Each open As Form In Application.OpenForms.Cast(Of Form).ToList()
+                                            If open IsNot form Then
+                                                shown = open.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(open)
+                                                open.Close()
+                                            End If
+                                        Next
+                                    End Sub
+            form.Show()
+            form.ResultTextBox.Text = "lyrik"
+            form.InputTextBox.Text = "7"
+            form.EnableCheckBox.Checked = True
+            IO.File.WriteAllText("Titel vergleichsliste.csv", "")
+            closer.Start()
+            form.StartButton.PerformClick()
+            Assert.Equal("Fertig", shown)
+            Assert.False(IO.File.Exists("Titel vergleichsliste.csv"))
+            Dim lines() As String = IO.File.ReadAllLines("Titel lyrik.csv")
+            Assert.Equal(23, lines.Length)
+            Assert.Equal("Herbstlied;Anna Berg;Gedicht;84;03.10.2026", lines(0))
+            Assert.Equal("Sternstunde;Nora Lorenz;Gedicht;108;04.05.2026", lines(22))
+            Assert.Equal("23", form.StatusMessageLabel.Text)
+            Assert.Equal("30", form.InputTextBox.Text)
+        End Using
+    End Sub
+End Class
