@@ -146,10 +146,11 @@ Partial Public Class PageScraperForm
             Dim t As String = url
 
             word = "<font face=arial size=1>"
-            ' Example: a tag found at position 10 makes the cut start at 16, covering 50
-            ' characters, and the value is taken up to the first "</font>" inside that window.
+            ' Example: a tag found at position 10 makes the cut start at 10, covering 50
+            ' characters with the tag, and the value is taken up to the first "</font>" inside
+            ' that window; the Replace below removes the tag.
             idposition = InStr(1, t, word)
-            cutstring = Mid(t, idposition + 6, 50)
+            cutstring = Mid(t, idposition, 50)
             f = "</font>"
             trimmed = ""
 
