@@ -51,9 +51,60 @@ Public Class PageHelperTests
             Assert.Equal("", form.ExtractPageValue())
         End Using
     End Sub
+
+    <Fact>
+    Public Sub ParseResponseTextReturnsTheValueInsideTheFontTag()
+        Using form As New PageScraperForm()
+            Assert.Equal("1.234", form.ParseResponseText("<td><font face=arial size=1>1.234</font></td>"))
+            Assert.Equal("", form.ParseResponseText("<font face=arial size=1>" & New String("x"c, 30) & "</font>"))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub InvokeDocumentScriptGivesScriptBrowserADocumentAndHandsItTheJoinedScript()
+        Dim printed As New IO.StringWriter()
+        Dim console As IO.TextWriter = System.Console.Out
+        System.Console.SetOut(printed)
+        Using form As New PageScraperForm()
+            form.InvokeDocumentScript("alert(1);", "close();")
+            System.Console.SetOut(console)
+            Assert.Equal("about:blank", form.ScriptBrowser.Url.ToString())
+            Assert.Equal(WebBrowserReadyState.Complete, form.ScriptBrowser.ReadyState)
+            Assert.Equal("eval ('(""alert(1);close();"")');", printed.ToString().Trim())
+        End Using
+    End Sub
 End Class
 
 Public Class JobTests
+
+    Private Shared Sub Raise(ByVal control As Control, ByVal name As String, ByVal e As EventArgs)
+        control.GetType().GetMethod(name, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(control, {e})
+    End Sub
+
+    <Fact>
+    Public Sub HomeLinkOpensTheStartAddress()
+        Using form As New PageScraperForm()
+            form.Show()
+            Raise(form.HomeLink, "OnLinkClicked", New LinkLabelLinkClickedEventArgs(form.HomeLink.Links(0)))
+            Assert.Equal("http://www.twitter.com/sampleprofile", form.MainBrowser.Url.ToString())
+            Assert.Equal("http://www.twitter.com/sampleprofile", SiteLog().Last())
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub CursorIsTheHandOverTheHomeLinkAndTheDefaultAfterLeaving()
+        Using form As New PageScraperForm()
+            form.Show()
+            Raise(form.HomeLink, "OnMouseEnter", EventArgs.Empty)
+            Assert.Same(Cursors.Hand, Cursor.Current)
+            Raise(form.HomeLink, "OnMouseLeave", EventArgs.Empty)
+            Assert.Same(Cursors.Default, Cursor.Current)
+            Raise(form.HomeLink, "OnMouseHover", EventArgs.Empty)
+            Assert.Same(Cursors.Hand, Cursor.Current)
+            Raise(form.HomeLink, "OnMouseLeave", EventArgs.Empty)
+            Assert.Same(Cursors.Default, Cursor.Current)
+        End Using
+    End Sub
 
     Private Shared Function SiteLog() As String()
         Return IO.File.ReadAllLines(Environment.GetEnvironmentVariable("SITE_LOG"))
