@@ -313,8 +313,10 @@ Partial Public Class PageScraperForm
                 line = ""
                 cellIndex = 0
                 For Each cell As HtmlElement In row.GetElementsByTagName("td")
-                    If cellIndex > 0 And cellIndex < columnCount Then line = line & ";"
-                    If cellIndex < columnCount Then line = line & System.Text.RegularExpressions.Regex.Replace(cell.OuterHtml, "<.*?>", String.Empty, System.Text.RegularExpressions.RegexOptions.Singleline)
+                    If cellIndex < columnCount Then
+                        If cellIndex > 0 Then line = line & ";"
+                        line = line & System.Text.RegularExpressions.Regex.Replace(cell.OuterHtml, "<.*?>", String.Empty, System.Text.RegularExpressions.RegexOptions.Singleline)
+                    End If
                     cellIndex = cellIndex + 1
                 Next
                 PrintLine(fileNumber, line)

@@ -69,7 +69,7 @@ Namespace Mono.WebKit
         Protected Overrides Function Answer(ByVal name As String, ByVal args() As Object) As Object
             If name.StartsWith("add_") Then handlers(name.Substring(4)) = args(0)
             Select Case name
-                Case "Load", "get_Initialized" : Return True
+                Case "Load" : Return True
                 Case "get_Navigation" : Return GetTransparentProxy()
                 Case "get_Document" : Return document
                 Case "Go" : If TypeOf args(0) Is String Then Go(args(0))
