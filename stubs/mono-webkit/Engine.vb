@@ -186,11 +186,12 @@ Namespace Mono.WebKit
         Public Shared Function Find(ByVal page As Page, ByVal offset As Integer, ByVal html As String, ByVal tag As String) As Object
             Dim items As New List(Of Object)
             Dim depth As Integer
+            Dim tags As New Regex("<(/?)" & tag & "\b[^>]*>", RegexOptions.IgnoreCase)
             If tag <> "" Then
                 For Each m As Match In New Regex("<" & tag & "\b[^>]*>", RegexOptions.IgnoreCase).Matches(html, If(offset = 0, 0, 1))
                     Dim outer As String = m.Value
                     depth = 1
-                    For Each t As Match In New Regex("<(/?)" & tag & "\b[^>]*>", RegexOptions.IgnoreCase).Matches(html, m.Index + m.Length)
+                    For Each t As Match In tags.Matches(html, m.Index + m.Length)
                         depth = depth + If(t.Groups(1).Value = "", 1, -1)
                         If depth = 0 Then
                             outer = html.Substring(m.Index, t.Index + t.Length - m.Index)
