@@ -53,6 +53,26 @@ Public Class PageHelperTests
     End Sub
 
     <Fact>
+    Public Sub ClickMatchingLinksOpensTheFirstIconLinkOnly()
+        Using form As PageScraperForm = Load("http://www.bookr.com/lyrik/ist-von-der-rubrik?c=de")
+            form.ClickMatchingLinks()
+            Assert.Equal("http://www.bookr.com/merken/eins", form.MainBrowser.Url.ToString())
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub ClickMatchingButtonsFocusesTheAnchorWithTheIdOfTextBox15()
+        Using form As PageScraperForm = Load("http://www.bookr.com/lyrik/ist-von-der-rubrik?c=de")
+            form.textBox15.Text = "text_9999"
+            form.ClickMatchingButtons()
+            Assert.Null(form.MainBrowser.Document.ActiveElement)
+            form.textBox15.Text = "text_1003"
+            form.ClickMatchingButtons()
+            Assert.Equal("text_1003", form.MainBrowser.Document.ActiveElement.GetAttribute("id"))
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub ParseResponseTextReturnsTheValueInsideTheFontTag()
         Using form As New PageScraperForm()
             Assert.Equal("1.234", form.ParseResponseText("<td><font face=arial size=1>1.234</font></td>"))

@@ -1,6 +1,8 @@
 ' Stand-in browser engine for Mono's WebBrowser control, not a real browser: Debian's Mono has none. It
 ' fetches a page with WebClient (https as http, through the http_proxy setting), raises the load events
 ' and answers the DOM calls that PageScraperForm makes from the page's markup. It runs no script.
+' It also supplies HtmlElement.Focus, which Mono 6.8 leaves unimplemented: a Harmony prefix hands it
+' to the engine's element.
 Namespace Mono.WebKit
 
     ''' <summary>
@@ -61,6 +63,23 @@ Namespace Mono.WebKit
         Inherits Stand
         Private ReadOnly handlers As New Dictionary(Of String, [Delegate])
         Private document As Object
+
+        ''' <summary>
+        ''' Patches HtmlElement.Focus once, when Mono first creates the engine.
+        ''' </summary>
+        Shared Sub New()
+            Dim focus As Reflection.MethodInfo = GetType(System.Windows.Forms.HtmlElement).GetMethod("Focus")
+            Call New HarmonyLib.Harmony("mono-webkit").Patch(focus, New HarmonyLib.HarmonyMethod(GetType(Engine), "FocusElement"))
+        End Sub
+
+        ''' <summary>
+        ''' The prefix for HtmlElement.Focus: focuses the control's element in the engine; False skips
+        ''' Mono's throwing original.
+        ''' </summary>
+        Private Shared Function FocusElement(ByVal ___element As IElement) As Boolean
+            ___element.Focus()
+            Return False
+        End Function
 
         Public Sub New(ByVal type As Type)
             MyBase.New(type)
