@@ -37,8 +37,8 @@ Partial Public Class PageScraperForm
                 MainBrowser.Navigate(baseUrl & "%.html")
             Else
                 category = category.Replace("/", "%2F")
-                baseUrl = "http://www.bookr.com/" & category & "/ist-von-der-rubrik?c=de"
-                MainBrowser.Navigate(baseUrl & "&L_0=&pc=&ort=&from-months=0&ptype=alle&rubric=&sort=escdate&zstart=")
+                baseUrl = "http://www.bookr.com/" & category & "/ist-von-der-rubrik?c=de&L_0=&pc=&ort=&from-months=0&ptype=alle&rubric=&sort=escdate&zstart="
+                MainBrowser.Navigate(baseUrl)
             End If
 
             waitCount = 0
@@ -79,9 +79,10 @@ Partial Public Class PageScraperForm
             ' at offsets 0, 10, 20 and 30, stopping earlier if offset / 10 exceeds maxPage.
             While ((offset / 10) <= maxPage And offset <= endOffset)
                 Dim pageUrl As String
-                ' The page number is offset / 10 rounded, plus one: offset 20 appends "3" to
-                ' baseUrl.
+                ' An author page's number is offset / 10 rounded, plus one: offset 20 appends "3" to
+                ' baseUrl; other categories' baseUrl ends in the paging parameter, which takes the offset.
                 pageUrl = baseUrl & (Math.Round(offset / 10, 0) + 1)
+                If ResultTextBox.Text <> "Autoren" Then pageUrl = baseUrl & offset
                 ' Below offset 10 the page already loaded above is used without navigating again.
                 If offset >= 10 Then
                     Me.MainBrowser.Navigate(pageUrl)

@@ -143,8 +143,8 @@ Public Class JobTests
             Assert.Equal({"http://www.bookr.com/de/a-suche?L_0=&pc=&ort=&from-months=0&ptype=alle&rubric=&sort=escdate",
                           "http://www.bookr.com/lyrik/ist-von-der-rubrik?c=de&L_0=&pc=&ort=&from-months=0&ptype=alle&rubric=&sort=escdate&zstart=",
                           "http://www.bookr.com/text/1001", "http://www.bookr.com/text/1002",
-                          "http://www.bookr.com/lyrik/ist-von-der-rubrik?c=de2", "http://www.bookr.com/text/1001", "http://www.bookr.com/text/1002",
-                          "http://www.bookr.com/lyrik/ist-von-der-rubrik?c=de3", "http://www.bookr.com/text/1001", "http://www.bookr.com/text/1002"},
+                          "http://www.bookr.com/lyrik/ist-von-der-rubrik?c=de&L_0=&pc=&ort=&from-months=0&ptype=alle&rubric=&sort=escdate&zstart=10", "http://www.bookr.com/text/1001", "http://www.bookr.com/text/1002",
+                          "http://www.bookr.com/lyrik/ist-von-der-rubrik?c=de&L_0=&pc=&ort=&from-months=0&ptype=alle&rubric=&sort=escdate&zstart=20", "http://www.bookr.com/text/1001", "http://www.bookr.com/text/1002"},
                          SiteLog().Skip(before))
             Assert.Equal(100, form.TaskProgressBar.Value)
             Assert.Equal("http://www.bookr.com/text/1001, http://www.bookr.com/text/1002", form.UrlTextBox.Text)
