@@ -49,9 +49,9 @@ Partial Public Class PageScraperForm
 
             Dim offset As Integer
             offset = 0
-            ' The text total read from the page sets the last page; a result of zero is raised to
-            ' one so at least one page is visited.
-            lastPage = ExtractPageText()
+            ' The text total read from the page sets the last page; a page without one reads as zero,
+            ' and zero is raised to one so at least one page is visited.
+            lastPage = Val(ExtractPageText())
             If lastPage = 0 Then
                 lastPage = 1
             End If

@@ -149,6 +149,12 @@ Public Class JobTests
             Assert.Equal(100, form.TaskProgressBar.Value)
             Assert.Equal("http://www.bookr.com/text/1001, http://www.bookr.com/text/1002", form.UrlTextBox.Text)
             Assert.False(form.LoadingPictureBox.Visible Or form.ErrorPictureBox.Visible)
+            ' A category with no texts has no total on its page: one page is visited.
+            form.ResultTextBox.Text = "krimi"
+            form.InputTextBox.Text = ""
+            form.StopButton.PerformClick()
+            Assert.Equal("2", form.InputTextBox.Text)
+            Assert.Equal("http://www.bookr.com/text/1002", SiteLog().Last())
         End Using
     End Sub
 

@@ -1,7 +1,8 @@
 ' Stand-in for the web sites that PageScraperForm visits, not the real sites: a small HTTP server on
 ' 127.0.0.1 that the program reaches through http_proxy. It builds a category's listing pages from
-' rows.txt (category;five cells), ten rows a page from zstart on; any other address gets a plain page
-' naming it. It prints each address it is asked for, one line per request.
+' rows.txt (category;five cells), ten rows a page from zstart on, with no text total for a category that
+' has no rows; any other address gets a plain page naming it. It prints each address it is asked for, one
+' line per request.
 Module Site
 
     Sub Main(ByVal args() As String)
@@ -37,7 +38,8 @@ Module Site
         Dim found = rows.Where(Function(row) row.StartsWith(category & ";")).ToList()
         Dim zstart As Integer = Val(Text.RegularExpressions.Regex.Match(address.Query, "zstart=(\d+)").Groups(1).Value)
         Dim page As New Text.StringBuilder("<html><head><title>" & category & "</title></head><body>" & vbLf)
-        page.Append("<p>Wortanzahl: alle, Insgesamt " & found.Count & " Texte</p>" & vbLf & "<table>" & vbLf)
+        If found.Count > 0 Then page.Append("<p>Wortanzahl: alle, Insgesamt " & found.Count & " Texte</p>" & vbLf)
+        page.Append("<table>" & vbLf)
         For index As Integer = zstart To Math.Min(zstart + 9, found.Count - 1)
             Dim cells() As String = found(index).Split(";"c)
             page.Append("<tr><td><a id=""text_" & (1001 + index) & """ href=""/text/" & (1001 + index) & """>" & cells(1) & "</a></td>")
