@@ -243,11 +243,11 @@ Partial Public Class PageScraperForm
                 ' encoding leaves the text unchanged.
                 FileOpen(fileNumber, _outputFolder & "Titel " & ResultTextBox.Text & ".csv", OpenMode.Input)
                 ' Reads line by line until end of file; lineCount counts every line read,
-                ' including a blank last line.
-                Do
+                ' including a blank last line, and stays 0 for an empty file.
+                Do While Not EOF(fileNumber)
                     line = LineInput(fileNumber)
                     lineCount = lineCount + 1
-                Loop While (Not (EOF(fileNumber)))
+                Loop
 
                 FileClose(fileNumber)
                 StatusMessageLabel.Text = lineCount
