@@ -359,9 +359,9 @@ Partial Public Class PageScraperForm
     ''' </summary>
     Private Declare Function PostMessageA _
     Lib "user32.dll" Alias _
-        "PostMessageA" (ByVal hwnd As Long, _
-            ByVal wMsg As Long, ByVal wParam As Long, _
-                ByVal lParam As Long) As Long
+        "PostMessageA" (ByVal hwnd As IntPtr, _
+            ByVal wMsg As Integer, ByVal wParam As IntPtr, _
+                ByVal lParam As IntPtr) As Integer
 
     ''' <summary>
     ''' A keystroke is posted as WmKeyDown followed by WmKeyUp, with the virtual-key code in wParam.
@@ -383,6 +383,6 @@ Partial Public Class PageScraperForm
     ''' <summary>
     ''' Returns nonzero when the Win32 call succeeds and zero when it fails.
     ''' </summary>
-    Declare Function GetCursorPos Lib "user32" (ByVal lpPoint As Coordinates) As Int32
+    Declare Function GetCursorPos Lib "user32" (ByRef lpPoint As Coordinates) As Int32
 
 End Class
