@@ -195,9 +195,9 @@ Partial Public Class PageScraperForm
             Dim h As Integer = 0
 
             For Each gh As HtmlElement In MainBrowser.Document.GetElementsByTagName("A")
-                ' h counts matched anchors, so at most 10 whose id equals textBox15.Text are
+                ' h counts matched anchors, so at most 10 whose id equals AnchorIdTextBox.Text are
                 ' processed; Equals here is an exact, case-sensitive comparison.
-                If gh.GetAttribute("id").Equals(textBox15.Text) And h < 10 Then
+                If gh.GetAttribute("id").Equals(AnchorIdTextBox.Text) And h < 10 Then
                     gh.Focus()
 
                     For Each btn As HtmlElement In MainBrowser.Document.GetElementsByTagName("")

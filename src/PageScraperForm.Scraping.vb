@@ -7,7 +7,7 @@ Partial Public Class PageScraperForm
     ''' the total count, then, for each offset from the offset box up to that plus the count box,
     ''' loads the page and runs ProcessUrl once per comma-separated address in UrlTextBox.
     ''' </summary>
-    Private Sub RunCrawl(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles StopButton.Click
+    Private Sub RunCrawl(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles CrawlButton.Click
         Dim startOffset, lastPage As Integer
         Dim entryLength, maxPage, entryIndex As Integer
         Try
@@ -17,7 +17,7 @@ Partial Public Class PageScraperForm
             Dim entry, category, baseUrl As String
             Dim waitCount As Integer
 
-            category = ResultTextBox.Text
+            category = CategoryTextBox.Text
             ' EncodeCategory's output becomes part of the base URL below.
             category = EncodeCategory(category)
 
@@ -32,7 +32,7 @@ Partial Public Class PageScraperForm
             End While
             ' The "Autoren" check uses the raw box text, while the other branch builds the URL
             ' from the encoded category with slashes escaped as %2F.
-            If ResultTextBox.Text = "Autoren" Then
+            If CategoryTextBox.Text = "Autoren" Then
                 baseUrl = "https://www.bookr.com/autoreninfo/verzeichnis/"
                 MainBrowser.Navigate(baseUrl & "%.html")
             Else
@@ -65,15 +65,15 @@ Partial Public Class PageScraperForm
             maxPage = lastPage + 1
             ' An empty or non-numeric page count defaults to maxPage; after that the count is
             ' always numeric, so the later fallback of 10 is not reached.
-            If IsNumeric(InputTextBox.Text) = False Then
-                InputTextBox.Text = maxPage
+            If IsNumeric(PageCountTextBox.Text) = False Then
+                PageCountTextBox.Text = maxPage
             End If
-            If IsNumeric(InputTextBox.Text) = False Then
-                InputTextBox.Text = 10
+            If IsNumeric(PageCountTextBox.Text) = False Then
+                PageCountTextBox.Text = 10
             End If
             Dim pageCount As Integer
             startOffset = OffsetTextBox.Text
-            pageCount = InputTextBox.Text
+            pageCount = PageCountTextBox.Text
             endOffset = startOffset + pageCount
             ' Offset advances by ten per pass. Example: offset box 0 and count box 30 gives passes
             ' at offsets 0, 10, 20 and 30, stopping earlier if offset / 10 exceeds maxPage.
@@ -82,7 +82,7 @@ Partial Public Class PageScraperForm
                 ' An author page's number is offset / 10 rounded, plus one: offset 20 appends "3" to
                 ' baseUrl; other categories' baseUrl ends in the paging parameter, which takes the offset.
                 pageUrl = baseUrl & (Math.Round(offset / 10, 0) + 1)
-                If ResultTextBox.Text <> "Autoren" Then pageUrl = baseUrl & offset
+                If CategoryTextBox.Text <> "Autoren" Then pageUrl = baseUrl & offset
                 ' Below offset 10 the page already loaded above is used without navigating again.
                 If offset >= 10 Then
                     Me.MainBrowser.Navigate(pageUrl)
@@ -184,10 +184,10 @@ Partial Public Class PageScraperForm
     ''' lines and shows the count in StatusMessageLabel.
     ''' </summary>
     Private Sub SaveResults(ByVal sender As System.Object, ByVal e As System.EventArgs) _
-        Handles StartButton.Click
+        Handles SaveTitlesButton.Click
         Try
             TaskProgressBar.Value = 10
-            If EnableCheckBox.Checked = True Then
+            If DeleteComparisonListCheckBox.Checked = True Then
                 ' When the checkbox is set, the old comparison list is deleted first; a failed
                 ' delete, such as a missing file, is ignored.
                 Dim oldList As String = _outputFolder & "Titel vergleichsliste.csv"
@@ -203,9 +203,9 @@ Partial Public Class PageScraperForm
 
 
 
-            category = ResultTextBox.Text
+            category = CategoryTextBox.Text
             category = EncodeCategory(category)
-            If ResultTextBox.Text = "Autoren" Then
+            If CategoryTextBox.Text = "Autoren" Then
                 MainBrowser.Navigate("www.literaturport.de/Autoren.html")
             Else
                 MainBrowser.Navigate("http://www.bookr.com/" & category & "/ist-von-der-rubrik/?L_0&pc&L_0&L_5&L_1%5Bbiografie%5D&L_1%5Btexte%5D&L_1%5Bzitate%5D&from-months&from-years&L_6&L_11%5Bdramaturgie%5D&L_11%5Btexte%5D&L_11%5Bzitate%5D&sort&L_12%5Bdramaturgie%5D&L_12%5Btexte%5D&L_12%5Bzitate%5D")
@@ -219,18 +219,18 @@ Partial Public Class PageScraperForm
             End While
             ' Only the exact text "7" makes the page total be read from the loaded document, with
             ' 10 added, into the count box.
-            If InputTextBox.Text = "7" Then
+            If PageCountTextBox.Text = "7" Then
 
                 Dim pageTotal As Integer
                 pageTotal = getpages(MainBrowser.DocumentText, "&zs")
-                InputTextBox.Text = pageTotal + 10
+                PageCountTextBox.Text = pageTotal + 10
             End If
             ' This category value gets a fixed file name; every other category uses its encoded
             ' form in the name.
-            If ResultTextBox.Text = "1%2Burbe%2Bit" Then
-                ScrapeDocument("Titel 1%2Burbe%2Bit.csv", "http://www.bookr.com/" & category & "/ist-von-der-rubrik/?L_1%5Btexte%5D=1&L_0&pc&L_0&L_5&L_1%5Bbiografie%5D&L_1%5Bzitate%5D&from-months&from-years&L_6&L_11%5Bdramaturgie%5D&L_11%5Btexte%5D&L_11%5Bzitate%5D&sort&L_12%5Bdramaturgie%5D&L_12%5Btexte%5D&L_12%5Bzitate%5D", CInt(InputTextBox.Text / 10), "5")
+            If CategoryTextBox.Text = "1%2Burbe%2Bit" Then
+                ScrapeDocument("Titel 1%2Burbe%2Bit.csv", "http://www.bookr.com/" & category & "/ist-von-der-rubrik/?L_1%5Btexte%5D=1&L_0&pc&L_0&L_5&L_1%5Bbiografie%5D&L_1%5Bzitate%5D&from-months&from-years&L_6&L_11%5Bdramaturgie%5D&L_11%5Btexte%5D&L_11%5Bzitate%5D&sort&L_12%5Bdramaturgie%5D&L_12%5Btexte%5D&L_12%5Bzitate%5D", CInt(PageCountTextBox.Text / 10), "5")
             Else
-                ScrapeDocument("Titel " & category & ".csv", "http://www.bookr.com/" & category & "/ist-von-der-rubrik/?L_1%5Btexte%5D=1&L_0&pc&L_0&L_5&L_1%5Bbiografie%5D&L_1%5Bzitate%5D&from-months&from-years&L_6&L_11%5Bdramaturgie%5D&L_11%5Btexte%5D&L_11%5Bzitate%5D&sort&L_12%5Bdramaturgie%5D&L_12%5Btexte%5D&L_12%5Bzitate%5D", CInt(InputTextBox.Text / 10), "5")
+                ScrapeDocument("Titel " & category & ".csv", "http://www.bookr.com/" & category & "/ist-von-der-rubrik/?L_1%5Btexte%5D=1&L_0&pc&L_0&L_5&L_1%5Bbiografie%5D&L_1%5Bzitate%5D&from-months&from-years&L_6&L_11%5Bdramaturgie%5D&L_11%5Btexte%5D&L_11%5Bzitate%5D&sort&L_12%5Bdramaturgie%5D&L_12%5Btexte%5D&L_12%5Bzitate%5D", CInt(PageCountTextBox.Text / 10), "5")
             End If
             lineCount = 0
 
@@ -241,7 +241,7 @@ Partial Public Class PageScraperForm
                 ' The file opened here is named from the raw box text, whereas the file written by
                 ' ScrapeDocument uses the encoded category, so the two names match only when
                 ' encoding leaves the text unchanged.
-                FileOpen(fileNumber, _outputFolder & "Titel " & ResultTextBox.Text & ".csv", OpenMode.Input)
+                FileOpen(fileNumber, _outputFolder & "Titel " & CategoryTextBox.Text & ".csv", OpenMode.Input)
                 ' Reads line by line until end of file; lineCount counts every line read,
                 ' including a blank last line, and stays 0 for an empty file.
                 Do While Not EOF(fileNumber)

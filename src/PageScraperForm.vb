@@ -11,17 +11,17 @@ Partial Public Class PageScraperForm
     ''' Nothing until InitializeComponent runs in the constructor.
     ''' </summary>
     Friend WithEvents MainBrowser As System.Windows.Forms.WebBrowser
-    Friend WithEvents ResultTextBox As System.Windows.Forms.TextBox
+    Friend WithEvents CategoryTextBox As System.Windows.Forms.TextBox
     Friend WithEvents StatusLabel As System.Windows.Forms.Label
     Friend WithEvents TitleLabel As System.Windows.Forms.Label
     Friend WithEvents UrlTextBox As System.Windows.Forms.TextBox
-    Friend WithEvents StartButton As System.Windows.Forms.Button
+    Friend WithEvents SaveTitlesButton As System.Windows.Forms.Button
     Friend WithEvents LoadProgress As System.Windows.Forms.ProgressBar
-    Friend WithEvents StopButton As System.Windows.Forms.Button
+    Friend WithEvents CrawlButton As System.Windows.Forms.Button
     Friend WithEvents CountLabel As System.Windows.Forms.Label
-    Friend WithEvents InputTextBox As System.Windows.Forms.TextBox
+    Friend WithEvents PageCountTextBox As System.Windows.Forms.TextBox
     Friend WithEvents SecondBrowser As System.Windows.Forms.WebBrowser
-    Friend WithEvents EnableCheckBox As System.Windows.Forms.CheckBox
+    Friend WithEvents DeleteComparisonListCheckBox As System.Windows.Forms.CheckBox
     Friend WithEvents SecondTabPage As System.Windows.Forms.TabPage
     Friend WithEvents MainTabControl As System.Windows.Forms.TabControl
     Friend WithEvents LogoPictureBox As System.Windows.Forms.PictureBox
@@ -60,13 +60,13 @@ Partial Public Class PageScraperForm
     Friend WithEvents _proxyTextBox As System.Windows.Forms.TextBox
     Friend WithEvents _portTextBox As System.Windows.Forms.TextBox
     Friend WithEvents _historyListBox As System.Windows.Forms.ListBox
-    Friend WithEvents _label15 As System.Windows.Forms.Label
-    Friend WithEvents _label16 As System.Windows.Forms.Label
-    Friend WithEvents _label14 As System.Windows.Forms.Label
+    Friend WithEvents _pageCountLabel As System.Windows.Forms.Label
+    Friend WithEvents _offsetLabel As System.Windows.Forms.Label
+    Friend WithEvents _urlLabel As System.Windows.Forms.Label
     Friend WithEvents _clearButton As System.Windows.Forms.Button
     Friend WithEvents _userTextBox As System.Windows.Forms.TextBox
-    Friend WithEvents _label17 As System.Windows.Forms.Label
-    Friend WithEvents _label13 As System.Windows.Forms.Label
+    Friend WithEvents _anchorIdLabel As System.Windows.Forms.Label
+    Friend WithEvents _categoryLabel As System.Windows.Forms.Label
     Friend WithEvents _forumLink As System.Windows.Forms.LinkLabel
     Friend WithEvents _autoSaveCheckBox As System.Windows.Forms.CheckBox
     Friend WithEvents _statusPictureBox As System.Windows.Forms.PictureBox
@@ -93,7 +93,7 @@ Partial Public Class PageScraperForm
     Friend WithEvents _fadeOutTimer As System.Windows.Forms.Timer
     Friend WithEvents CrawlTimer As System.Windows.Forms.Timer
     Friend WithEvents OffsetTextBox As System.Windows.Forms.TextBox
-    Friend WithEvents textBox15 As System.Windows.Forms.TextBox
+    Friend WithEvents AnchorIdTextBox As System.Windows.Forms.TextBox
     Friend WithEvents ScriptBrowser As System.Windows.Forms.WebBrowser
 
     ''' <summary>
@@ -119,19 +119,19 @@ Partial Public Class PageScraperForm
         Me._components = New System.ComponentModel.Container()
         Me.MainBrowser = New System.Windows.Forms.WebBrowser()
         Me.ScriptBrowser = New System.Windows.Forms.WebBrowser()
-        Me._label13 = New System.Windows.Forms.Label()
-        Me.ResultTextBox = New System.Windows.Forms.TextBox()
-        Me._label14 = New System.Windows.Forms.Label()
+        Me._categoryLabel = New System.Windows.Forms.Label()
+        Me.CategoryTextBox = New System.Windows.Forms.TextBox()
+        Me._urlLabel = New System.Windows.Forms.Label()
         Me.UrlTextBox = New System.Windows.Forms.TextBox()
-        Me._label15 = New System.Windows.Forms.Label()
-        Me.InputTextBox = New System.Windows.Forms.TextBox()
-        Me._label16 = New System.Windows.Forms.Label()
+        Me._pageCountLabel = New System.Windows.Forms.Label()
+        Me.PageCountTextBox = New System.Windows.Forms.TextBox()
+        Me._offsetLabel = New System.Windows.Forms.Label()
         Me.OffsetTextBox = New System.Windows.Forms.TextBox()
-        Me._label17 = New System.Windows.Forms.Label()
-        Me.textBox15 = New System.Windows.Forms.TextBox()
-        Me.EnableCheckBox = New System.Windows.Forms.CheckBox()
-        Me.StopButton = New System.Windows.Forms.Button()
-        Me.StartButton = New System.Windows.Forms.Button()
+        Me._anchorIdLabel = New System.Windows.Forms.Label()
+        Me.AnchorIdTextBox = New System.Windows.Forms.TextBox()
+        Me.DeleteComparisonListCheckBox = New System.Windows.Forms.CheckBox()
+        Me.CrawlButton = New System.Windows.Forms.Button()
+        Me.SaveTitlesButton = New System.Windows.Forms.Button()
         Me.TaskProgressBar = New System.Windows.Forms.ProgressBar()
         Me.StatusMessageLabel = New System.Windows.Forms.Label()
         Me.HomeLink = New System.Windows.Forms.LinkLabel()
@@ -152,25 +152,25 @@ Partial Public Class PageScraperForm
         Me.ScriptBrowser.Name = "ScriptBrowser"
         Me.ScriptBrowser.Size = New System.Drawing.Size(200, 400)
         '
-        '_label13
+        '_categoryLabel
         '
-        Me._label13.Location = New System.Drawing.Point(12, 15)
-        Me._label13.Name = "_label13"
-        Me._label13.Size = New System.Drawing.Size(90, 20)
-        Me._label13.Text = "Kategorie"
+        Me._categoryLabel.Location = New System.Drawing.Point(12, 15)
+        Me._categoryLabel.Name = "_categoryLabel"
+        Me._categoryLabel.Size = New System.Drawing.Size(90, 20)
+        Me._categoryLabel.Text = "Kategorie"
         '
-        'ResultTextBox
+        'CategoryTextBox
         '
-        Me.ResultTextBox.Location = New System.Drawing.Point(110, 12)
-        Me.ResultTextBox.Name = "ResultTextBox"
-        Me.ResultTextBox.Size = New System.Drawing.Size(200, 20)
+        Me.CategoryTextBox.Location = New System.Drawing.Point(110, 12)
+        Me.CategoryTextBox.Name = "CategoryTextBox"
+        Me.CategoryTextBox.Size = New System.Drawing.Size(200, 20)
         '
-        '_label14
+        '_urlLabel
         '
-        Me._label14.Location = New System.Drawing.Point(12, 41)
-        Me._label14.Name = "_label14"
-        Me._label14.Size = New System.Drawing.Size(90, 20)
-        Me._label14.Text = "Adressen"
+        Me._urlLabel.Location = New System.Drawing.Point(12, 41)
+        Me._urlLabel.Name = "_urlLabel"
+        Me._urlLabel.Size = New System.Drawing.Size(90, 20)
+        Me._urlLabel.Text = "Adressen"
         '
         'UrlTextBox
         '
@@ -178,25 +178,25 @@ Partial Public Class PageScraperForm
         Me.UrlTextBox.Name = "UrlTextBox"
         Me.UrlTextBox.Size = New System.Drawing.Size(462, 20)
         '
-        '_label15
+        '_pageCountLabel
         '
-        Me._label15.Location = New System.Drawing.Point(12, 67)
-        Me._label15.Name = "_label15"
-        Me._label15.Size = New System.Drawing.Size(90, 20)
-        Me._label15.Text = "Anzahl"
+        Me._pageCountLabel.Location = New System.Drawing.Point(12, 67)
+        Me._pageCountLabel.Name = "_pageCountLabel"
+        Me._pageCountLabel.Size = New System.Drawing.Size(90, 20)
+        Me._pageCountLabel.Text = "Anzahl"
         '
-        'InputTextBox
+        'PageCountTextBox
         '
-        Me.InputTextBox.Location = New System.Drawing.Point(110, 64)
-        Me.InputTextBox.Name = "InputTextBox"
-        Me.InputTextBox.Size = New System.Drawing.Size(60, 20)
+        Me.PageCountTextBox.Location = New System.Drawing.Point(110, 64)
+        Me.PageCountTextBox.Name = "PageCountTextBox"
+        Me.PageCountTextBox.Size = New System.Drawing.Size(60, 20)
         '
-        '_label16
+        '_offsetLabel
         '
-        Me._label16.Location = New System.Drawing.Point(190, 67)
-        Me._label16.Name = "_label16"
-        Me._label16.Size = New System.Drawing.Size(60, 20)
-        Me._label16.Text = "Offset"
+        Me._offsetLabel.Location = New System.Drawing.Point(190, 67)
+        Me._offsetLabel.Name = "_offsetLabel"
+        Me._offsetLabel.Size = New System.Drawing.Size(60, 20)
+        Me._offsetLabel.Text = "Offset"
         '
         'OffsetTextBox
         '
@@ -204,39 +204,39 @@ Partial Public Class PageScraperForm
         Me.OffsetTextBox.Name = "OffsetTextBox"
         Me.OffsetTextBox.Size = New System.Drawing.Size(60, 20)
         '
-        '_label17
+        '_anchorIdLabel
         '
-        Me._label17.Location = New System.Drawing.Point(330, 67)
-        Me._label17.Name = "_label17"
-        Me._label17.Size = New System.Drawing.Size(60, 20)
-        Me._label17.Text = "Anker-ID"
+        Me._anchorIdLabel.Location = New System.Drawing.Point(330, 67)
+        Me._anchorIdLabel.Name = "_anchorIdLabel"
+        Me._anchorIdLabel.Size = New System.Drawing.Size(60, 20)
+        Me._anchorIdLabel.Text = "Anker-ID"
         '
-        'textBox15
+        'AnchorIdTextBox
         '
-        Me.textBox15.Location = New System.Drawing.Point(390, 64)
-        Me.textBox15.Name = "textBox15"
-        Me.textBox15.Size = New System.Drawing.Size(182, 20)
+        Me.AnchorIdTextBox.Location = New System.Drawing.Point(390, 64)
+        Me.AnchorIdTextBox.Name = "AnchorIdTextBox"
+        Me.AnchorIdTextBox.Size = New System.Drawing.Size(182, 20)
         '
-        'EnableCheckBox
+        'DeleteComparisonListCheckBox
         '
-        Me.EnableCheckBox.Location = New System.Drawing.Point(330, 12)
-        Me.EnableCheckBox.Name = "EnableCheckBox"
-        Me.EnableCheckBox.Size = New System.Drawing.Size(242, 20)
-        Me.EnableCheckBox.Text = "Vergleichsliste löschen"
+        Me.DeleteComparisonListCheckBox.Location = New System.Drawing.Point(330, 12)
+        Me.DeleteComparisonListCheckBox.Name = "DeleteComparisonListCheckBox"
+        Me.DeleteComparisonListCheckBox.Size = New System.Drawing.Size(242, 20)
+        Me.DeleteComparisonListCheckBox.Text = "Vergleichsliste löschen"
         '
-        'StopButton
+        'CrawlButton
         '
-        Me.StopButton.Location = New System.Drawing.Point(12, 94)
-        Me.StopButton.Name = "StopButton"
-        Me.StopButton.Size = New System.Drawing.Size(140, 25)
-        Me.StopButton.Text = "Seiten abrufen"
+        Me.CrawlButton.Location = New System.Drawing.Point(12, 94)
+        Me.CrawlButton.Name = "CrawlButton"
+        Me.CrawlButton.Size = New System.Drawing.Size(140, 25)
+        Me.CrawlButton.Text = "Seiten abrufen"
         '
-        'StartButton
+        'SaveTitlesButton
         '
-        Me.StartButton.Location = New System.Drawing.Point(160, 94)
-        Me.StartButton.Name = "StartButton"
-        Me.StartButton.Size = New System.Drawing.Size(140, 25)
-        Me.StartButton.Text = "Titel speichern"
+        Me.SaveTitlesButton.Location = New System.Drawing.Point(160, 94)
+        Me.SaveTitlesButton.Name = "SaveTitlesButton"
+        Me.SaveTitlesButton.Size = New System.Drawing.Size(140, 25)
+        Me.SaveTitlesButton.Text = "Titel speichern"
         '
         'TaskProgressBar
         '
@@ -274,19 +274,19 @@ Partial Public Class PageScraperForm
         Me.ClientSize = New System.Drawing.Size(796, 572)
         Me.Controls.Add(Me.MainBrowser)
         Me.Controls.Add(Me.ScriptBrowser)
-        Me.Controls.Add(Me._label13)
-        Me.Controls.Add(Me.ResultTextBox)
-        Me.Controls.Add(Me._label14)
+        Me.Controls.Add(Me._categoryLabel)
+        Me.Controls.Add(Me.CategoryTextBox)
+        Me.Controls.Add(Me._urlLabel)
         Me.Controls.Add(Me.UrlTextBox)
-        Me.Controls.Add(Me._label15)
-        Me.Controls.Add(Me.InputTextBox)
-        Me.Controls.Add(Me._label16)
+        Me.Controls.Add(Me._pageCountLabel)
+        Me.Controls.Add(Me.PageCountTextBox)
+        Me.Controls.Add(Me._offsetLabel)
         Me.Controls.Add(Me.OffsetTextBox)
-        Me.Controls.Add(Me._label17)
-        Me.Controls.Add(Me.textBox15)
-        Me.Controls.Add(Me.EnableCheckBox)
-        Me.Controls.Add(Me.StopButton)
-        Me.Controls.Add(Me.StartButton)
+        Me.Controls.Add(Me._anchorIdLabel)
+        Me.Controls.Add(Me.AnchorIdTextBox)
+        Me.Controls.Add(Me.DeleteComparisonListCheckBox)
+        Me.Controls.Add(Me.CrawlButton)
+        Me.Controls.Add(Me.SaveTitlesButton)
         Me.Controls.Add(Me.TaskProgressBar)
         Me.Controls.Add(Me.StatusMessageLabel)
         Me.Controls.Add(Me.HomeLink)

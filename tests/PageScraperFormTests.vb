@@ -7,7 +7,7 @@ Public Class PageScraperFormTests
         Using form As New PageScraperForm()
             form.Show()
             Application.DoEvents()
-            For Each control As Control In New Control() {form.MainBrowser, form.ScriptBrowser, form.ResultTextBox, form.UrlTextBox, form.InputTextBox, form.OffsetTextBox, form.textBox15, form.EnableCheckBox, form.StopButton, form.StartButton, form.TaskProgressBar, form.StatusMessageLabel, form.HomeLink, form.LoadingPictureBox, form.ErrorPictureBox}
+            For Each control As Control In New Control() {form.MainBrowser, form.ScriptBrowser, form.CategoryTextBox, form.UrlTextBox, form.PageCountTextBox, form.OffsetTextBox, form.AnchorIdTextBox, form.DeleteComparisonListCheckBox, form.CrawlButton, form.SaveTitlesButton, form.TaskProgressBar, form.StatusMessageLabel, form.HomeLink, form.LoadingPictureBox, form.ErrorPictureBox}
                 Assert.Same(form, control.Parent)
                 Assert.True(control.Visible, control.Name)
             Next
@@ -61,12 +61,12 @@ Public Class PageHelperTests
     End Sub
 
     <Fact>
-    Public Sub ClickMatchingButtonsFocusesTheAnchorWithTheIdOfTextBox15()
+    Public Sub ClickMatchingButtonsFocusesTheAnchorWithTheIdInTheAnchorIdBox()
         Using form As PageScraperForm = Load("http://www.bookr.com/lyrik/ist-von-der-rubrik?c=de")
-            form.textBox15.Text = "text_9999"
+            form.AnchorIdTextBox.Text = "text_9999"
             form.ClickMatchingButtons()
             Assert.Null(form.MainBrowser.Document.ActiveElement)
-            form.textBox15.Text = "text_1003"
+            form.AnchorIdTextBox.Text = "text_1003"
             form.ClickMatchingButtons()
             Assert.Equal("text_1003", form.MainBrowser.Document.ActiveElement.GetAttribute("id"))
         End Using
@@ -134,12 +134,12 @@ Public Class JobTests
     Public Sub CrawlVisitsTheListingPagesAndEachAddressOnEveryPass()
         Using form As New PageScraperForm()
             form.Show()
-            form.ResultTextBox.Text = "lyrik"
-            form.InputTextBox.Text = "20"
+            form.CategoryTextBox.Text = "lyrik"
+            form.PageCountTextBox.Text = "20"
             form.OffsetTextBox.Text = "0"
             form.UrlTextBox.Text = "http://www.bookr.com/text/1001, http://www.bookr.com/text/1002"
             Dim before As Integer = SiteLog().Length
-            form.StopButton.PerformClick()
+            form.CrawlButton.PerformClick()
             Assert.Equal({"http://www.bookr.com/de/a-suche?L_0=&pc=&ort=&from-months=0&ptype=alle&rubric=&sort=escdate",
                           "http://www.bookr.com/lyrik/ist-von-der-rubrik?c=de&L_0=&pc=&ort=&from-months=0&ptype=alle&rubric=&sort=escdate&zstart=",
                           "http://www.bookr.com/text/1001", "http://www.bookr.com/text/1002",
@@ -150,10 +150,10 @@ Public Class JobTests
             Assert.Equal("http://www.bookr.com/text/1001, http://www.bookr.com/text/1002", form.UrlTextBox.Text)
             Assert.False(form.LoadingPictureBox.Visible Or form.ErrorPictureBox.Visible)
             ' A category with no texts has no total on its page: one page is visited.
-            form.ResultTextBox.Text = "krimi"
-            form.InputTextBox.Text = ""
-            form.StopButton.PerformClick()
-            Assert.Equal("2", form.InputTextBox.Text)
+            form.CategoryTextBox.Text = "krimi"
+            form.PageCountTextBox.Text = ""
+            form.CrawlButton.PerformClick()
+            Assert.Equal("2", form.PageCountTextBox.Text)
             Assert.Equal("http://www.bookr.com/text/1002", SiteLog().Last())
         End Using
     End Sub
@@ -171,12 +171,12 @@ Public Class JobTests
                                         Next
                                     End Sub
             form.Show()
-            form.ResultTextBox.Text = "lyrik"
-            form.InputTextBox.Text = "7"
-            form.EnableCheckBox.Checked = True
+            form.CategoryTextBox.Text = "lyrik"
+            form.PageCountTextBox.Text = "7"
+            form.DeleteComparisonListCheckBox.Checked = True
             IO.File.WriteAllText("Titel vergleichsliste.csv", "")
             closer.Start()
-            form.StartButton.PerformClick()
+            form.SaveTitlesButton.PerformClick()
             Assert.Equal("Fertig", shown)
             Assert.False(IO.File.Exists("Titel vergleichsliste.csv"))
             Dim lines() As String = IO.File.ReadAllLines("Titel lyrik.csv")
@@ -184,7 +184,7 @@ Public Class JobTests
             Assert.Equal("Herbstlied;Anna Berg;Gedicht;84;03.10.2026", lines(0))
             Assert.Equal("Sternstunde;Nora Lorenz;Gedicht;108;04.05.2026", lines(22))
             Assert.Equal("23", form.StatusMessageLabel.Text)
-            Assert.Equal("30", form.InputTextBox.Text)
+            Assert.Equal("30", form.PageCountTextBox.Text)
         End Using
     End Sub
 End Class
