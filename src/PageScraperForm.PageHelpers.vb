@@ -29,17 +29,17 @@ Partial Public Class PageScraperForm
         ' No return type is declared, so the function returns Object, and with no Return statement
         ' that value is always Nothing; any failure is swallowed by the empty Catch.
         Try
-            Dim gh As HtmlElement
+            Dim image As HtmlElement
             Dim i, n As Integer
 
-            For Each gh In MainBrowser.Document.GetElementsByTagName("IMG")
+            For Each image In MainBrowser.Document.GetElementsByTagName("IMG")
 
                 ' VB's And does not short-circuit, so all three tests run each time; the n = 0
                 ' test means only the first image whose markup holds both icon paths is clicked,
                 ' since n becomes 1 afterwards.
-                If gh.OuterHtml.Contains("/icons/item_stopped_selected_16x16.gif") And gh.OuterHtml.Contains("/icons/app_item_width_16x16.gif") And
+                If image.OuterHtml.Contains("/icons/item_stopped_selected_16x16.gif") And image.OuterHtml.Contains("/icons/app_item_width_16x16.gif") And
                    n = 0 Then
-                    gh.Focus()
+                    image.Focus()
                     i = 0
 
                     ' Pumps the message queue 10000 times so the focus change is processed before
@@ -49,7 +49,7 @@ Partial Public Class PageScraperForm
                         i += 1
                     Loop
 
-                    gh.InvokeMember("click")
+                    image.InvokeMember("click")
                     n += 1
 
                 End If
@@ -86,48 +86,48 @@ Partial Public Class PageScraperForm
     End Sub
 
     ''' <summary>
-    ''' Only the first anchor is read because of Exit For; with no anchors, et is never assigned and
+    ''' Only the first anchor is read because of Exit For; with no anchors, html is never assigned and
     ''' Nothing is returned.
     ''' </summary>
     Public Function GetElementsHtml()
-        Dim tagcollection As System.Windows.Forms.HtmlElementCollection
-        Dim et As Object
-        Dim ele As HtmlElement
+        Dim anchors As System.Windows.Forms.HtmlElementCollection
+        Dim html As Object
+        Dim anchor As HtmlElement
 
-        tagcollection = MainBrowser.Document.GetElementsByTagName("a")
-        For Each ele In tagcollection
-            et = ele.OuterHtml
+        anchors = MainBrowser.Document.GetElementsByTagName("a")
+        For Each anchor In anchors
+            html = anchor.OuterHtml
             Exit For
         Next
-        Return et
+        Return html
     End Function
 
     Public Function ExtractPageValue()
-        Dim trimmed As String
+        Dim html As String
 
         Try
 
-            trimmed = CStr(GetElementsHtml())
-            Dim f As String = "id="
+            html = CStr(GetElementsHtml())
+            Dim marker As String = "id="
             ' Example: if "id=" starts at position 4, the cut starts at 13 and takes up to 150
             ' characters; if "id=" is missing, InStr gives 0 and the cut starts at 9.
-            Dim idposition As Integer = InStr(1, trimmed, f)
-            Dim cutstring As String = Mid(trimmed, idposition + 9, 150)
-            f = Chr(34)
-            Dim CutString2 As String = ""
+            Dim idposition As Integer = InStr(1, html, marker)
+            Dim cutstring As String = Mid(html, idposition + 9, 150)
+            marker = Chr(34)
+            Dim idValue As String = ""
 
             Try
 
                 ' Without a double quote in the cut, InStr gives 0, Mid gets length -1 and throws,
-                ' and the inner Catch leaves CutString2 empty, so "" is returned.
-                idposition = InStr(1, cutstring, f)
-                CutString2 = Mid(cutstring, 1, idposition - 1)
+                ' and the inner Catch leaves idValue empty, so "" is returned.
+                idposition = InStr(1, cutstring, marker)
+                idValue = Mid(cutstring, 1, idposition - 1)
 
             Catch
 
             End Try
 
-            ExtractPageValue = CutString2
+            ExtractPageValue = idValue
         Catch ex As Exception
 
 
@@ -136,29 +136,28 @@ Partial Public Class PageScraperForm
     End Function
 
 
-    Public Function ParseResponseText(ByVal url As String)
+    Public Function ParseResponseText(ByVal html As String)
         Try
             Dim trimmed As String
-            Dim f As String
+            Dim marker As String
             Dim idposition As Integer
             Dim word As String
             Dim cutstring As String
-            Dim t As String = url
 
             word = "<font face=arial size=1>"
             ' Example: a tag found at position 10 makes the cut start at 10, covering 50
             ' characters with the tag, and the value is taken up to the first "</font>" inside
             ' that window; the Replace below removes the tag.
-            idposition = InStr(1, t, word)
-            cutstring = Mid(t, idposition, 50)
-            f = "</font>"
+            idposition = InStr(1, html, word)
+            cutstring = Mid(html, idposition, 50)
+            marker = "</font>"
             trimmed = ""
 
 
             Try
                 ' If "</font>" is not within those 50 characters, Mid throws on length -1 and
                 ' trimmed stays "", so the early return below is skipped.
-                idposition = InStr(1, cutstring, f)
+                idposition = InStr(1, cutstring, marker)
                 trimmed = Mid(cutstring, 1, idposition - 1)
                 trimmed = trimmed.Replace("<font face=arial size=1>", "")
 
@@ -170,10 +169,10 @@ Partial Public Class PageScraperForm
                 Return trimmed
             End If
 
-            f = ""
+            marker = ""
 
             Try
-                idposition = InStr(1, cutstring, f)
+                idposition = InStr(1, cutstring, marker)
                 trimmed = Mid(cutstring, 1, idposition - 1)
                 trimmed = trimmed.Replace("", "")
 
@@ -192,16 +191,16 @@ Partial Public Class PageScraperForm
 
         Try
             Dim i As Integer
-            Dim h As Integer = 0
+            Dim matchCount As Integer = 0
 
-            For Each gh As HtmlElement In MainBrowser.Document.GetElementsByTagName("A")
-                ' h counts matched anchors, so at most 10 whose id equals AnchorIdTextBox.Text are
+            For Each anchor As HtmlElement In MainBrowser.Document.GetElementsByTagName("A")
+                ' matchCount counts matched anchors, so at most 10 whose id equals AnchorIdTextBox.Text are
                 ' processed; Equals here is an exact, case-sensitive comparison.
-                If gh.GetAttribute("id").Equals(AnchorIdTextBox.Text) And h < 10 Then
-                    gh.Focus()
+                If anchor.GetAttribute("id").Equals(AnchorIdTextBox.Text) And matchCount < 10 Then
+                    anchor.Focus()
 
                     For Each btn As HtmlElement In MainBrowser.Document.GetElementsByTagName("")
-                        If btn.OuterHtml.Contains("") And btn.OuterHtml.Contains("") And h < 10 Then
+                        If btn.OuterHtml.Contains("") And btn.OuterHtml.Contains("") And matchCount < 10 Then
                             btn.Focus()
                             i = 0
                             Do While i < 10000
@@ -212,7 +211,7 @@ Partial Public Class PageScraperForm
                         End If
                     Next
 
-                    h += 1
+                    matchCount += 1
                 End If
             Next
         Catch ex As Exception
@@ -225,7 +224,7 @@ Partial Public Class PageScraperForm
 #Region "testskript"
 
     Public Function InvokeDocumentScript(ByVal inject As String, ByVal jscinject As String)
-        Dim ant As String
+        Dim script As String
         Try
 
 
@@ -240,8 +239,8 @@ Partial Public Class PageScraperForm
 
             ' inject and jscinject end up joined in that order into one string, passed as the
             ' single script argument.
-            ant = String.Concat(Parameters)
-            Me.ScriptBrowser.Document.InvokeScript("", New Object() {ant})
+            script = String.Concat(Parameters)
+            Me.ScriptBrowser.Document.InvokeScript("", New Object() {script})
             Dim i As Integer
 
             ' Waits up to 15000 pump iterations for the page to finish, then returns either way.

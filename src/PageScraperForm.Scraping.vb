@@ -150,30 +150,30 @@ Partial Public Class PageScraperForm
     ''' </summary>
     Public Function ExtractPageText()
         Try
-            Dim ace As System.Windows.Forms.HtmlElement
-            Dim ALL As System.Windows.Forms.HtmlElementCollection
+            Dim paragraph As System.Windows.Forms.HtmlElement
+            Dim paragraphs As System.Windows.Forms.HtmlElementCollection
 
-            Dim conti, part As String
+            Dim content, part As String
             Dim pos, pos2 As Integer
-            conti = ""
-            ALL = MainBrowser.Document.GetElementsByTagName("p")
-            For Each ace In ALL
-                If ace.OuterHtml.Contains("Wortanzahl") And ace.OuterHtml.Length < 150 Then
+            content = ""
+            paragraphs = MainBrowser.Document.GetElementsByTagName("p")
+            For Each paragraph In paragraphs
+                If paragraph.OuterHtml.Contains("Wortanzahl") And paragraph.OuterHtml.Length < 150 Then
 
-                    conti = ace.OuterHtml
-                    conti = System.Text.RegularExpressions.Regex.Replace(conti, "<.*?>", String.Empty, System.Text.RegularExpressions.RegexOptions.Singleline)
+                    content = paragraph.OuterHtml
+                    content = System.Text.RegularExpressions.Regex.Replace(content, "<.*?>", String.Empty, System.Text.RegularExpressions.RegexOptions.Singleline)
 
                     part = "Insgesamt"
-                    pos = InStr(1, conti, part)
-                    part = Mid(conti, pos + Len(part), 100)
+                    pos = InStr(1, content, part)
+                    part = Mid(content, pos + Len(part), 100)
                     pos2 = InStr(1, part, "Texte")
                     part = Mid(part, 1, pos2 - 1)
 
-                    conti = part.Replace(".", "")
-                    conti = conti.Replace(" ", "")
+                    content = part.Replace(".", "")
+                    content = content.Replace(" ", "")
                 End If
             Next
-            ExtractPageText = conti
+            ExtractPageText = content
         Catch ex As Exception
 
         End Try
