@@ -113,7 +113,7 @@ Partial Public Class PageScraperForm
             ' characters; if "id=" is missing, InStr gives 0 and the cut starts at 9.
             Dim idposition As Integer = InStr(1, html, marker)
             Dim cutstring As String = Mid(html, idposition + 9, 150)
-            marker = Chr(34)
+            marker = ControlChars.Quote
             Dim idValue As String = ""
 
             Try

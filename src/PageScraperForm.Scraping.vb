@@ -9,7 +9,7 @@ Partial Public Class PageScraperForm
     ''' </summary>
     Private Sub RunCrawl(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles CrawlButton.Click
         Dim startOffset, lastPage As Integer
-        Dim entryLength, maxPage, entryIndex As Integer
+        Dim maxPage, entryIndex As Integer
         Try
             CrawlTimer.Start()
             TaskProgressBar.Value = 10
@@ -96,18 +96,15 @@ Partial Public Class PageScraperForm
                     End While
                 End If
 
-                Dim urlList, savedUrl As String
+                Dim savedUrl As String
                 Dim entries() As String
                 ' UrlTextBox holds a comma-separated list; its text is saved so it can be restored
                 ' after each entry has been written into it.
-                urlList = UrlTextBox.Text
                 savedUrl = UrlTextBox.Text
-                entries = urlList.Split(","c)
+                entries = savedUrl.Split(","c)
                 For entryIndex = 0 To entries.Length - 1
                     entry = entries(entryIndex)
-                    entryLength = 0
-                    entryLength = entry.Length
-                    If entryLength > 1 Then
+                    If entry.Length > 1 Then
                         ' Only one leading and one trailing space are removed; entries shorter
                         ' than two characters after this are skipped.
                         If entry.Substring(0, 1) = " " Then entry = entry.Substring(1, entry.Length - 1)
@@ -236,7 +233,7 @@ Partial Public Class PageScraperForm
 
 
             Try
-                Dim fileNumber As String = FreeFile()
+                Dim fileNumber As Integer = FreeFile()
 
                 ' The file opened here is named from the raw box text, whereas the file written by
                 ' ScrapeDocument uses the encoded category, so the two names match only when
